@@ -1,0 +1,100 @@
+' Stand-in for the Silverlight browser plug-in: starts the application, feeds it the commands read from
+' standard input and prints its screen as text.
+Imports System.Text
+Imports System.Windows
+Imports System.Windows.Controls
+
+Namespace Silverlight
+
+    Public NotInheritable Class Plugin
+        Friend Shared ReadOnly Windows As New List(Of ChildWindow)
+        Private Shared Current As Application
+
+        Public Shared Sub Start(ByVal app As Application)
+            Current = app
+            Windows.Clear()
+            Route(AddressOf app.RaiseStartup)
+        End Sub
+
+        Public Shared Sub Run(ByVal app As Application)
+            Start(app)
+            Console.WriteLine(Screen())
+            Dim Line = Console.ReadLine()
+            Do Until Line Is Nothing OrElse Line = "quit"
+                Console.WriteLine("> " & Line)
+                Dim Words = (Line & " ").Split(" "c, 2)
+                Select Case Words(0)
+                    Case "click" : Click(Words(1).Trim())
+                    Case "tab" : Tab(CInt(Val(Words(1))))
+                    Case Else : Console.WriteLine("Commands: click NAME, tab N, quit")
+                End Select
+                Console.WriteLine(Screen())
+                Line = Console.ReadLine()
+            Loop
+            Route(AddressOf app.RaiseExit)
+        End Sub
+
+        ' Clicks a button of the topmost open ChildWindow, else of the page.
+        Public Shared Sub Click(ByVal name As String)
+            Dim Target = TryCast(If(Windows.LastOrDefault(), Page()).FindName(name), Button)
+            If Target Is Nothing Then
+                Console.WriteLine($"There is no button {name}.")
+            ElseIf Not Target.IsEnabled Then
+                Console.WriteLine($"{name} is disabled.")
+            Else
+                Route(AddressOf Target.RaiseClick)
+            End If
+        End Sub
+
+        ' Clicks the header of tab number (1 the first).
+        Public Shared Sub Tab(ByVal number As Integer)
+            Dim Tabs = Page().Tree().OfType(Of TabControl).First()
+            If number < 1 OrElse number > Tabs.Items.Count Then
+                Console.WriteLine($"There is no tab {number}.")
+            Else
+                Route(Sub() Tabs.SelectedItem = Tabs.Items(number - 1))
+            End If
+        End Sub
+
+        Private Shared Function Page() As FrameworkElement
+            Return CType(Current.RootVisual, FrameworkElement)
+        End Function
+
+        ' Runs an input; an exception that escapes goes to Application.UnhandledException.
+        Private Shared Sub Route(ByVal Work As Action)
+            Try
+                Work()
+            Catch Ex As Exception
+                Dim Args As New ApplicationUnhandledExceptionEventArgs With {.ExceptionObject = Ex}
+                Current.RaiseUnhandledException(Args)
+                If Not Args.Handled Then
+                    Console.Error.WriteLine(Ex)
+                    Environment.Exit(1)
+                End If
+            End Try
+        End Sub
+
+        Public Shared Function Screen() As String
+            Dim Lines As New StringBuilder()
+            For Each Window In {Page()}.Concat(Windows)
+                If TypeOf Window Is ChildWindow Then Lines.AppendLine($"[{Window.GetType().Name}]")
+                Dim Elements = Window.Tree().ToList()
+                Lines.AppendLine("Buttons: " & String.Join(", ", Elements.OfType(Of Button).Select(Function(B) B.Name & If(B.IsEnabled, "", " (disabled)"))))
+                For Each Element In Elements
+                    If TypeOf Element Is TabControl Then
+                        Dim Tabs = CType(Element, TabControl)
+                        Lines.AppendLine(Element.Name & ": " & String.Join(" | ", Tabs.Items.Cast(Of TabItem).Select(Function(T, I) $"{I + 1} {T.Header}" & If(T Is Tabs.SelectedItem, " (selected)", ""))))
+                    ElseIf TypeOf Element Is RichTextBox Then
+                        Lines.AppendLine("Editor: " & CType(Element, RichTextBox).Xaml)
+                    ElseIf TypeOf Element Is Label Then
+                        Lines.AppendLine($"{Element.Name}: {CType(Element, Label).Content}")
+                    ElseIf TypeOf Element Is TextBox Then
+                        Lines.AppendLine($"{Element.Name}: {CType(Element, TextBox).Text}")
+                    End If
+                Next
+            Next
+            Return Lines.ToString()
+        End Function
+    End Class
+
+End Namespace
