@@ -3,6 +3,8 @@
 Imports System.Text
 Imports System.Windows
 Imports System.Windows.Controls
+Imports System.Windows.Documents
+Imports System.Windows.Input
 
 Namespace Silverlight
 
@@ -22,11 +24,14 @@ Namespace Silverlight
             Dim Line = Console.ReadLine()
             Do Until Line Is Nothing OrElse Line = "quit"
                 Console.WriteLine("> " & Line)
-                Dim Words = (Line & " ").Split(" "c, 2)
-                Select Case Words(0)
-                    Case "click" : Click(Words(1).Trim())
-                    Case "tab" : Tab(CInt(Val(Words(1))))
-                    Case Else : Console.WriteLine("Commands: click NAME, tab N, quit")
+                Dim Verb = Line.Split(" "c)(0), Rest = Line.Substring(Math.Min(Line.Length, Verb.Length + 1))
+                Dim Numbers = Rest.Split(" "c).Select(Function(Word) CInt(Val(Word))).ToArray()
+                Select Case Verb
+                    Case "click" : Click(Rest)
+                    Case "tab" : Tab(Numbers(0))
+                    Case "type" : [Type](Rest)
+                    Case "select" : [Select](Numbers(0), Numbers.Last())
+                    Case Else : Console.WriteLine("Commands: click NAME, tab N, type TEXT, select FROM TO, quit")
                 End Select
                 Console.WriteLine(Screen())
                 Line = Console.ReadLine()
@@ -55,6 +60,33 @@ Namespace Silverlight
                 Route(Sub() Tabs.SelectedItem = Tabs.Items(number - 1))
             End If
         End Sub
+
+        ' Types into the shown editor: replaces its selection and raises TextInput.
+        Public Shared Sub [Type](ByVal text As String)
+            Dim Editor = ShownEditor()
+            If Editor IsNot Nothing Then
+                Route(Sub()
+                          Editor.Selection.Text = text
+                          Editor.RaiseTextInput(New TextCompositionEventArgs With {.Text = text})
+                      End Sub)
+            End If
+        End Sub
+
+        ' Selects the characters from to to (counted from 0) in the shown editor.
+        Public Shared Sub [Select](ByVal from As Integer, ByVal [to] As Integer)
+            Dim Editor = ShownEditor()
+            If Editor Is Nothing OrElse Math.Min(from, [to]) < 0 OrElse Math.Max(from, [to]) > Editor.Letters.Count Then
+                Console.WriteLine($"There is no text from {from} to {[to]}.")
+            Else
+                Editor.Selection.Select(New TextPointer(from), New TextPointer([to]))
+            End If
+        End Sub
+
+        Private Shared Function ShownEditor() As RichTextBox
+            Dim Editor = Page().Tree().OfType(Of RichTextBox).FirstOrDefault()
+            If Editor Is Nothing Then Console.WriteLine("There is no editor.")
+            Return Editor
+        End Function
 
         Private Shared Function Page() As FrameworkElement
             Return CType(Current.RootVisual, FrameworkElement)

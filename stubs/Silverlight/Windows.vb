@@ -58,6 +58,10 @@ Namespace System.Windows
 
     Public Class UIElement
         Public Event TextInput(ByVal sender As Object, ByVal e As Input.TextCompositionEventArgs)
+
+        Friend Sub RaiseTextInput(ByVal e As Input.TextCompositionEventArgs)
+            RaiseEvent TextInput(Me, e)
+        End Sub
     End Class
 
     Public Class FrameworkElement
