@@ -1,5 +1,5 @@
+Imports System.IO
 Imports System.Windows
-Imports System.Windows.Controls
 Imports DocumentSpace
 Imports Silverlight
 Imports Xunit
@@ -25,7 +25,7 @@ Public Class DocumentSpaceTests
 #Region "Tabs"
     <Fact>
     Public Sub StartShowsOneSelectedDocument()
-        Assert.Equal(AllEnabled & vbLf & "TabCell: 1 New Document (selected)", Plugin.Screen().Split(vbLf & "Editor")(0))
+        Assert.StartsWith(AllEnabled & vbLf & "TabCell: 1 New Document (selected)" & vbLf, Plugin.Screen())
     End Sub
 
     <Fact>
@@ -55,7 +55,8 @@ Public Class DocumentSpaceTests
     <Fact>
     Public Sub ClosingTheLastTabDisablesTheDocumentButtons()
         Plugin.Click("CloseButton")
-        Assert.StartsWith("Buttons: NewButton, OpenButton, SaveButton (disabled), PrintButton (disabled), CloseButton (disabled), CutButton (disabled), CopyButton (disabled), PasteButton (disabled), SelectAllButton (disabled), BoldButton (disabled), ItalicButton (disabled), UnderlineButton (disabled), AboutButton" & vbLf & "TabCell: " & vbLf, Plugin.Screen())
+        Dim Disabled = AllEnabled.Replace("Button,", "Button (disabled),").Replace("NewButton (disabled)", "NewButton").Replace("OpenButton (disabled)", "OpenButton")
+        Assert.StartsWith(Disabled & vbLf & "TabCell: " & vbLf, Plugin.Screen())
         Plugin.Click("NewButton")
         Assert.StartsWith(AllEnabled, Plugin.Screen())
     End Sub
@@ -105,21 +106,58 @@ Public Class DocumentSpaceTests
     <InlineData("ItalicButton", "FontStyle=""Italic""")>
     <InlineData("UnderlineButton", "TextDecorations=""Underline""")>
     Public Sub FormattingTurnsOnThenOffAndResetsAMixedSelection(ByVal Button As String, ByVal Attribute As String)
+        Dim Formatted = $"<Paragraph><Run Text=""ab"" {Attribute} /><Run Text="" cd"" /></Paragraph>", Plain = "<Paragraph><Run Text=""ab cd"" /></Paragraph>"
         Plugin.Type("ab cd")
+        ' Select, click, and the document that follows: on, empty selection, off, on again, mixed.
+        For Each [Step] In {(0, 2, Formatted), (1, 1, Formatted), (0, 2, Plain), (0, 2, Formatted), (0, 5, Plain)}
+            Plugin.Select([Step].Item1, [Step].Item2)
+            Plugin.Click(Button)
+            Assert.Equal([Step].Item3, Paragraphs())
+        Next
+    End Sub
+#End Region
+
+#Region "Files"
+    Private ReadOnly Folder As String = Directory.CreateTempSubdirectory().FullName
+
+    ' Clicks the button and answers its file dialog.
+    Private Sub ClickAndAnswer(ByVal Button As String, ByVal FileName As String)
+        Console.SetIn(New StringReader(If(FileName = "", "", Path.Combine(Folder, FileName)) & vbLf))
+        Plugin.Click(Button)
+    End Sub
+
+    <Fact>
+    Public Sub SaveThenOpenRoundTrips()
+        Plugin.Type("Hi" & vbLf & "there")
         Plugin.Select(0, 2)
-        Plugin.Click(Button)
-        Assert.Equal($"<Paragraph><Run Text=""ab"" {Attribute} /><Run Text="" cd"" /></Paragraph>", Paragraphs())
-        Plugin.Select(1, 1)
-        Plugin.Click(Button)
-        Assert.Equal($"<Paragraph><Run Text=""ab"" {Attribute} /><Run Text="" cd"" /></Paragraph>", Paragraphs())
-        Plugin.Select(0, 2)
-        Plugin.Click(Button)
-        Assert.Equal("<Paragraph><Run Text=""ab cd"" /></Paragraph>", Paragraphs())
-        Plugin.Select(0, 2)
-        Plugin.Click(Button)
-        Plugin.Select(0, 5)
-        Plugin.Click(Button)
-        Assert.Equal("<Paragraph><Run Text=""ab cd"" /></Paragraph>", Paragraphs())
+        Plugin.Click("BoldButton")
+        ClickAndAnswer("SaveButton", "a.xaml")
+        Dim Saved = Shown().Editor.Xaml
+        Assert.Equal(Text.Encoding.UTF8.GetBytes(Saved), File.ReadAllBytes(Path.Combine(Folder, "a.xaml")))
+        ClickAndAnswer("OpenButton", "a.xaml")
+        Assert.Contains("TabCell: 1 New Document | 2 a.xaml (selected)", Plugin.Screen())
+        Assert.Equal(Saved, Shown().Editor.Xaml)
+    End Sub
+
+    <Fact>
+    Public Sub OpenIgnoresOtherExtensionsAndCancelDoesNothing()
+        File.WriteAllText(Path.Combine(Folder, "a.txt"), "text")
+        ClickAndAnswer("OpenButton", "a.txt")
+        ClickAndAnswer("OpenButton", "")
+        ClickAndAnswer("SaveButton", "")
+        Assert.Contains("TabCell: 1 New Document (selected)" & vbLf, Plugin.Screen())
+        Assert.Equal({"a.txt"}, Directory.GetFiles(Folder).Select(AddressOf Path.GetFileName))
+    End Sub
+
+    <Fact>
+    Public Sub ABadDocumentIsReportedAndTheProgramGoesOn()
+        File.WriteAllText(Path.Combine(Folder, "bad.xaml"), "not xaml")
+        Dim Errors As New StringWriter()
+        Console.SetError(Errors)
+        ClickAndAnswer("OpenButton", "bad.xaml")
+        Assert.StartsWith("throw new Error(""Unhandled Error in Silverlight Application ", Errors.ToString())
+        Plugin.Click("NewButton")
+        Assert.Contains("| 3 New Document (selected)", Plugin.Screen())
     End Sub
 #End Region
 

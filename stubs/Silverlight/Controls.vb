@@ -1,7 +1,7 @@
 ' Stand-in for Silverlight's controls and its SDK's (System.Windows.Controls): they hold state and raise events, and draw nothing.
 Imports System.Collections.ObjectModel
 
-Namespace System.Windows.Controls
+Namespace Global.System.Windows.Controls
 
     Public Class Control
         Inherits FrameworkElement

@@ -3,7 +3,7 @@
 Imports <xmlns="http://schemas.microsoft.com/winfx/2006/xaml/presentation">
 Imports System.Windows.Documents
 
-Namespace System.Windows
+Namespace Global.System.Windows
 
     Public Class DependencyProperty
         Public Shared ReadOnly UnsetValue As New Object()
@@ -68,14 +68,14 @@ Namespace System.Windows
 
 End Namespace
 
-Namespace System.Windows.Input
+Namespace Global.System.Windows.Input
     Public Class TextCompositionEventArgs
         Inherits RoutedEventArgs
         Public Property Text As String
     End Class
 End Namespace
 
-Namespace System.Windows.Documents
+Namespace Global.System.Windows.Documents
 
     Public Class Inline
         Public Shared ReadOnly FontWeightProperty As New DependencyProperty("FontWeight", FontWeights.Normal, FontWeights.Bold)
@@ -149,7 +149,7 @@ Namespace System.Windows.Documents
 
 End Namespace
 
-Namespace System.Windows.Controls
+Namespace Global.System.Windows.Controls
 
     Public Class RichTextBox
         Inherits Control

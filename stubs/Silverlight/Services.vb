@@ -1,37 +1,68 @@
-' Stand-in for Silverlight's file dialogs, dispatcher and browser page.
-Namespace System.Windows
+' Stand-in for Silverlight's file dialogs (they ask on the console), dispatcher and browser page.
+Namespace Global.System.Windows
+
     Public Class Deployment
         Public Shared ReadOnly Property Current As New Deployment()
         Public ReadOnly Property Dispatcher As New Threading.Dispatcher()
     End Class
+
 End Namespace
-Namespace System.Windows.Threading
+
+Namespace Global.System.Windows.Threading
+
+    ' The host runs the queue after each input.
     Public Class Dispatcher
+        Friend ReadOnly Queue As New Queue(Of Action)
+
         Public Sub BeginInvoke(ByVal a As Action)
+            Queue.Enqueue(a)
         End Sub
     End Class
+
 End Namespace
-Namespace System.Windows.Browser
-    Public Class HtmlPage
+
+Namespace Global.System.Windows.Browser
+
+    Public NotInheritable Class HtmlPage
         Public Shared ReadOnly Property Window As New HtmlWindow()
     End Class
+
+    ' Writes the script where the browser's console would show it.
     Public Class HtmlWindow
         Public Function Eval(ByVal code As String) As Object
+            Console.Error.WriteLine(code)
+            Return Nothing
         End Function
     End Class
+
 End Namespace
-Namespace System.Windows.Controls
-    Public Class OpenFileDialog
+
+Namespace Global.System.Windows.Controls
+
+    ' Asks the host's user for a file name; an empty line is Cancel.
+    Public MustInherit Class FileDialog
         Public Property Filter As String
         Public Property File As IO.FileInfo
+
         Public Function ShowDialog() As Boolean?
+            Console.WriteLine($"{Me.GetType().Name} ({Filter}): file name?")
+            Dim Name = Console.ReadLine()
+            If Name = "" Then Return False
+            File = New IO.FileInfo(Name)
+            Return True
         End Function
     End Class
+
+    Public Class OpenFileDialog
+        Inherits FileDialog
+    End Class
+
     Public Class SaveFileDialog
-        Public Property Filter As String
-        Public Function ShowDialog() As Boolean?
-        End Function
+        Inherits FileDialog
+
         Public Function OpenFile() As IO.Stream
+            Return File.Create()
         End Function
     End Class
+
 End Namespace

@@ -1,7 +1,8 @@
 ' Stand-in for Silverlight's application model (System.Windows): no rendering, only state and events.
+Imports <xmlns:x="http://schemas.microsoft.com/winfx/2006/xaml">
 Imports System.Windows.Controls
 
-Namespace System.Windows
+Namespace Global.System.Windows
 
     Public Class Application
         Public Event Startup(ByVal sender As Object, ByVal e As StartupEventArgs)
@@ -24,15 +25,13 @@ Namespace System.Windows
 
         ' Builds the tree of the embedded .xaml named by the uri onto component.
         Public Shared Sub LoadComponent(ByVal component As Object, ByVal resourceLocator As Uri)
-            Dim Name = resourceLocator.OriginalString.Substring(resourceLocator.OriginalString.LastIndexOf("/"c) + 1)
-            Using Stream = component.GetType().Assembly.GetManifestResourceStream(Name)
+            Using Stream = component.GetType().Assembly.GetManifestResourceStream(IO.Path.GetFileName(resourceLocator.OriginalString))
                 Build(component, XElement.Load(Stream))
             End Using
         End Sub
 
         Private Shared Sub Build(ByVal Element As Object, ByVal Markup As XElement)
-            Dim Name = Markup.Attribute(XName.Get("Name", "http://schemas.microsoft.com/winfx/2006/xaml"))
-            If Name IsNot Nothing Then CType(Element, FrameworkElement).Name = Name.Value
+            If Markup.@x:Name IsNot Nothing Then CType(Element, FrameworkElement).Name = Markup.@x:Name
             If Markup.@Content IsNot Nothing Then CType(Element, ContentControl).Content = Markup.@Content
             For Each ChildMarkup In Markup.Elements().Where(Function(c) Not c.Name.LocalName.Contains("."))
                 Dim Child = Activator.CreateInstance(GetType(Control).Assembly.GetType("System.Windows.Controls." & ChildMarkup.Name.LocalName, True))
