@@ -6,6 +6,9 @@ Partial Public Class AboutDialog
 
     Public Sub New()
         InitializeComponent()
+        Dim Info As New AssemblyName(GetType(AboutDialog).Assembly.FullName)
+        TitleLabel.Content = Info.Name
+        VersionLabel.Content = Info.Version.ToString()
     End Sub
 
     ''' <summary>

@@ -97,6 +97,14 @@ Partial Public Class MainPage
     End Sub
 #End Region
 
+#Region "Print"
+    Private Sub PrintButton_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles PrintButton.Click
+        Dim Document As New PrintDocument()
+        AddHandler Document.PrintPage, Sub(PrintSender, Args) Args.PageVisual = SelectedDocument.Editor
+        Document.Print(SelectedDocument.Header)
+    End Sub
+#End Region
+
 #End Region
 
 #Region "Document editing"

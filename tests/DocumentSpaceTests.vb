@@ -161,4 +161,34 @@ Public Class DocumentSpaceTests
     End Sub
 #End Region
 
+#Region "Print and dialogs"
+    <Fact>
+    Public Sub PrintPrintsTheTextUnderTheHeader()
+        Plugin.Type("Page one")
+        Dim Printed As New StringWriter()
+        Console.SetOut(Printed)
+        Plugin.Click("PrintButton")
+        Assert.Equal("New Document, page 1:" & vbLf & "Page one" & vbLf, Printed.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub AboutShowsNameAndVersionAndOKClosesIt()
+        Plugin.Click("AboutButton")
+        Assert.Contains("[AboutDialog]" & vbLf & "Buttons: OKButton" & vbLf & "TitleLabel: DocumentSpace" & vbLf & "VersionLabel: 1.0.0.0" & vbLf, Plugin.Screen())
+        Plugin.Click("OKButton")
+        Assert.DoesNotContain("[AboutDialog]", Plugin.Screen())
+    End Sub
+
+    <Fact>
+    Public Sub NewDialogOKAndCancelSetTheResultAndClose()
+        For Each Answer In {("OKButton", True), ("CancelButton", False)}
+            Dim Dialog As New NewDialog()
+            Dialog.Show()
+            Plugin.Click(Answer.Item1)
+            Assert.Equal(Answer.Item2, Dialog.DialogResult)
+            Assert.DoesNotContain("[NewDialog]", Plugin.Screen())
+        Next
+    End Sub
+#End Region
+
 End Class

@@ -26,7 +26,7 @@ Namespace Global.System.Windows
         Bold
     End Enum
 
-    Public NotInheritable Class FontWeights
+    Public Class FontWeights
         Public Const Normal As FontWeight = FontWeight.Normal, Bold As FontWeight = FontWeight.Bold
     End Class
 
@@ -35,7 +35,7 @@ Namespace Global.System.Windows
         Italic
     End Enum
 
-    Public NotInheritable Class FontStyles
+    Public Class FontStyles
         Public Const Normal As FontStyle = FontStyle.Normal, Italic As FontStyle = FontStyle.Italic
     End Class
 
@@ -46,11 +46,11 @@ Namespace Global.System.Windows
         End Function
     End Class
 
-    Public NotInheritable Class TextDecorations
+    Public Class TextDecorations
         Public Shared ReadOnly Underline As New TextDecorationCollection()
     End Class
 
-    Public NotInheritable Class Clipboard
+    Public Class Clipboard
         Private Shared Held As String = ""
 
         Public Shared Sub SetText(ByVal text As String)

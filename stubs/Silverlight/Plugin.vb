@@ -5,7 +5,7 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Documents
 
-Public NotInheritable Class Plugin
+Public Class Plugin
     Friend Shared ReadOnly Windows As New List(Of ChildWindow)
     Private Shared Current As Application
 

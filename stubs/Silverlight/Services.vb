@@ -1,4 +1,4 @@
-' Stand-in for Silverlight's file dialogs (they ask on the console), dispatcher and browser page.
+' Stand-in for Silverlight's file dialogs (they ask on the console), dispatcher, browser page and printer.
 Namespace Global.System.Windows
 
     Public Class Deployment
@@ -23,7 +23,7 @@ End Namespace
 
 Namespace Global.System.Windows.Browser
 
-    Public NotInheritable Class HtmlPage
+    Public Class HtmlPage
         Public Shared ReadOnly Property Window As New HtmlWindow()
     End Class
 
@@ -63,6 +63,32 @@ Namespace Global.System.Windows.Controls
         Public Function OpenFile() As IO.Stream
             Return File.Create()
         End Function
+    End Class
+
+End Namespace
+
+Namespace Global.System.Windows.Printing
+
+    Public Class PrintPageEventArgs
+        Inherits EventArgs
+        Public Property PageVisual As UIElement
+        Public Property HasMorePages As Boolean
+    End Class
+
+    ' Prints each page to standard output: the document name and page number, then a RichTextBox's text.
+    Public Class PrintDocument
+        Public Event PrintPage As EventHandler(Of PrintPageEventArgs)
+
+        Public Sub Print(ByVal documentName As String)
+            Dim Page = 0, Args As PrintPageEventArgs
+            Do
+                Page += 1
+                Args = New PrintPageEventArgs()
+                RaiseEvent PrintPage(Me, Args)
+                Console.WriteLine($"{documentName}, page {Page}:")
+                If TypeOf Args.PageVisual Is Controls.RichTextBox Then Console.WriteLine(String.Concat(CType(Args.PageVisual, Controls.RichTextBox).Letters.Select(Function(L) L.Character)))
+            Loop While Args.HasMorePages
+        End Sub
     End Class
 
 End Namespace
