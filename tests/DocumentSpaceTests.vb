@@ -120,7 +120,6 @@ Public Class DocumentSpaceTests
 #Region "Files"
     Private ReadOnly Folder As String = Directory.CreateTempSubdirectory().FullName
 
-    ' Clicks the button and answers its file dialog.
     Private Sub ClickAndAnswer(ByVal Button As String, ByVal FileName As String)
         Console.SetIn(New StringReader(If(FileName = "", "", Path.Combine(Folder, FileName)) & vbLf))
         Plugin.Click(Button)
