@@ -60,9 +60,9 @@ Partial Public Class MainPage
                 ' so this call must come first.
                 NewButton_Click(Nothing, Nothing)
                 SelectedDocument.Header = Dialog.File.Name
-                Dim Reader As StreamReader = Dialog.File.OpenText
-                SelectedDocument.Editor.Xaml = Reader.ReadToEnd
-                Reader.Close()
+                Using Reader As StreamReader = Dialog.File.OpenText
+                    SelectedDocument.Editor.Xaml = Reader.ReadToEnd
+                End Using
             Else
 
             End If

@@ -155,6 +155,7 @@ Public Class DocumentSpaceTests
         Console.SetError(Errors)
         ClickAndAnswer("OpenButton", "bad.xaml")
         Assert.StartsWith("throw new Error(""Unhandled Error in Silverlight Application ", Errors.ToString())
+        File.Open(Path.Combine(Folder, "bad.xaml"), FileMode.Open, FileAccess.Read, FileShare.None).Close()
         Plugin.Click("NewButton")
         Assert.Contains("| 3 New Document (selected)", Plugin.Screen())
     End Sub
