@@ -85,7 +85,7 @@ Partial Public Class MainPage
         Dialog.Filter = "Supported Documents(.xaml)|*.xaml"
         ' Cancelling returns False, and no file is opened or written.
         If Dialog.ShowDialog() Then
-            Using FileOut As FileStream = CType(Dialog.OpenFile(), FileStream)
+            Using FileOut As Stream = Dialog.OpenFile()
                 Dim Encoding As New UTF8Encoding()
                 ' GetBytes emits no byte order mark, so the file holds only the UTF-8 bytes of the
                 ' Xaml text.
